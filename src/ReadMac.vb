@@ -237,8 +237,8 @@ Public Class ReadMac
 
     Private Sub lee_regs()
         Try
-            ' Registry key and value names are case-insensitive, so this opens the same key
-            ' Crea_regs creates even though the case differs.
+            ' Registry key names are case-insensitive, so this opens the same key Crea_regs
+            ' creates even though the case differs; value names must match as written.
             regDat = Registry.CurrentUser.OpenSubKey("Software\Lordatec\ReadMac", False)
             If regDat Is Nothing Then
                 Crea_regs()
@@ -248,7 +248,7 @@ Public Class ReadMac
             ' Stored values come back as strings and are converted implicitly; if one fails to
             ' convert, the remaining reads are skipped.
             TextBox1.Text = regDat.GetValue("Server", 0)
-            DateTimePicker1.Value = regDat.GetValue("Time", 0)
+            DateTimePicker1.Value = regDat.GetValue("time", 0)
             DateTimePicker1.Checked = regDat.GetValue("iNet", 0)
 
             regDat.Close()
