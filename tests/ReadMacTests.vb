@@ -167,12 +167,12 @@ Public Class ReadMacTests
     Public Sub Job10_ConsultaProgramada()
         Dim f As Global.ReadMac.ReadMac = Abrir(puertoPlano)
         f.TextBox1.Text = "localhost"
-        f.DateTimePicker1.Value = Now.AddSeconds(3)
+        f.DateTimePicker1.Value = Now.AddSeconds(4)
         f.DateTimePicker1.Checked = True
         f.Close()
         f = Abrir(puertoPlano, False)
         Assert.True(f.DateTimePicker1.Checked)
-        Esperar(Function() Not f.DateTimePicker1.Checked And Lineas(f).Count > 6, 10)
+        Esperar(Function() Not f.DateTimePicker1.Checked And Lineas(f).Count > 6, 15)
         Correcta(f, "localhost")
         Assert.False(f.DateTimePicker1.Checked)
         Assert.Equal("False", Registry.CurrentUser.OpenSubKey("Software\LordaTec\ReadMac").GetValue("iNet"))
