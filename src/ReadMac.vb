@@ -63,9 +63,8 @@ Public Class ReadMac
 
         Dim ts As String = DateTime.Now.ToString("dd/MM/yyyy HH:mm:ss:ffff tt")
 
+        Dim a_Client As New TcpClient
         Try
-
-            Dim a_Client As New TcpClient
 
             ' TcpClient instances 
             Dim a_NetworkStream As NetworkStream
@@ -130,6 +129,7 @@ Public Class ReadMac
 
         Catch ex As Exception
 
+            a_Client.Close()
             ListBox1.Items.Add(ex.ToString())
             ListBox1.Items.Add("Servicio No Disponible")
 
@@ -161,17 +161,17 @@ Public Class ReadMac
 
         ' CInt throws on an empty or non-numeric first field; the exception reaches the Catch in
         ' callservice, which lists it with "Servicio No Disponible".
-        num1 = CInt(s_array(0))
+        num3 = CInt(s_array(0))
 
         'Error
         If chkError.Checked Then
-            num1 = 54
+            num3 = 54
         End If
-        ListBox1.Items.Add("Recibido:   " & num1)
+        ListBox1.Items.Add("Recibido:   " & num3)
 
-        ' With chkError checked, num1 becomes 54, so this comparison fails unless the reply's
-        ' first field is itself 54.
-        If CDbl(s_array(0)) = num1 Then
+        ' num1 is the number sent. With chkError checked, num3 becomes 54, so this comparison
+        ' fails unless the number sent was itself 54.
+        If num3 = num1 Then
             ListBox1.Items.Add("Conexion Correcta!")
             For Each s As String In s_array
                 ListBox1.Items.Add(s)
@@ -217,8 +217,8 @@ Public Class ReadMac
             ' the next tick would check the picker again.
             graba_regchk()
             ListBox1.Items.Clear()
-            ' path is not set here, so the zip copy uses the path from the last button click.
             serv = TextBox1.Text
+            path = "\\" & serv & "\C\Winlic\"
             callservice()
         End If
     End Sub
@@ -260,7 +260,7 @@ Public Class ReadMac
     Private Sub Crea_regs()
         Try
             regDat = Registry.CurrentUser.OpenSubKey("Software", True)
-            regDat.CreateSubKey("LordaTec\ReadMac")
+            regDat.CreateSubKey("LordaTec\ReadMac").Close()
             regDat.Close()
             regDat = Registry.CurrentUser.OpenSubKey("Software\LordaTec\ReadMac", True)
             regDat.SetValue("Server", TextBox1.Text)

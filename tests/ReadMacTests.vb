@@ -142,6 +142,21 @@ Public Class ReadMacTests
         f.Button1.PerformClick()
         Assert.Equal("Recibido:   54", Lineas(f)(4))
         Assert.Equal("Error de Validacion!", Lineas(f)(5))
+        ' Without the box, a reply that starts with another number fails the same way.
+        Dim otro As New TcpListener(IPAddress.Any, 0)
+        otro.Start()
+        Dim hilo As New Thread(Sub()
+                                   Dim c As TcpClient = otro.AcceptTcpClient()
+                                   c.GetStream().Read(New Byte(99) {}, 0, 100)
+                                   c.GetStream().Write(System.Text.Encoding.ASCII.GetBytes("7;otro"), 0, 6)
+                               End Sub)
+        hilo.IsBackground = True
+        hilo.Start()
+        f.chkError.Checked = False
+        f.txbPort.Text = CType(otro.LocalEndpoint, IPEndPoint).Port.ToString
+        f.Button1.PerformClick()
+        Assert.Equal("Recibido:   7", Lineas(f)(4))
+        Assert.Equal("Error de Validacion!", Lineas(f)(5))
     End Sub
 
     <Fact>
