@@ -63,10 +63,10 @@ Public Class ReadMac
 
         Dim ts As String = DateTime.Now.ToString("dd/MM/yyyy HH:mm:ss:ffff tt")
 
+        ' TcpClient instances 
         Dim a_Client As New TcpClient
         Try
 
-            ' TcpClient instances 
             Dim a_NetworkStream As NetworkStream
             Dim ipv4 As String
             ipv4 = GetIpV4(serv)
@@ -89,21 +89,21 @@ Public Class ReadMac
                 a_NetworkStream.Write(sendBytes, 0, sendBytes.Length)
                 ListBox1.Items.Add("Enviado:    " & num1.ToString)
                 ' Declare buffer
-                Dim Email(a_Client.ReceiveBufferSize) As Byte
+                Dim receiveBytes(a_Client.ReceiveBufferSize) As Byte
                 If chkPausa.Checked Then
                     ListBox1.Items.Add("Wait...")
                     ' This sleeps on the UI thread, so the form and Timer1 stop responding for 30
                     ' seconds.
                     Thread.Sleep(30000) 'Ojo Activar comentario para pruebas de Timer
                 End If
-                a_NetworkStream.Read(Email, 0, CInt(a_Client.ReceiveBufferSize))
+                a_NetworkStream.Read(receiveBytes, 0, a_Client.ReceiveBufferSize)
                 ' Print the read value
                 Dim st As String
-                st = System.Text.Encoding.ASCII.GetString(Email)
+                st = System.Text.Encoding.ASCII.GetString(receiveBytes)
                 ' The buffer holds ReceiveBufferSize + 1 bytes and a single Read fills only what
                 ' has arrived, so the unused zero bytes are trimmed here.
                 st = st.Trim(ControlChars.NullChar)
-                st2 = st.ToString
+                st2 = st
                 If chkMD5.Checked Then
                     st2 = cryp.DecryptPassword(st2)
                 End If
