@@ -45,9 +45,7 @@ Public Class ReadMac
 
         For Each ip As System.Net.IPAddress In entry.AddressList
             If ip.AddressFamily = AddressFamily.InterNetwork Then
-                Dim st As String
-                st = ip.ToString
-                ipv4 = st
+                ipv4 = ip.ToString
                 Exit For
             End If
         Next
@@ -205,12 +203,9 @@ Public Class ReadMac
     End Sub
 
     Sub checktime()
-        Dim test As Date
-        test = DateTimePicker1.Value
-
         ' Only hour, minute and second are compared, so the date part is ignored and the run
         ' happens only if a tick falls within the matching second.
-        If test.Hour = Now.Hour And DateTimePicker1.Value.Minute = Now.Minute And DateTimePicker1.Value.Second = Now.Second And DateTimePicker1.Checked = True Then
+        If DateTimePicker1.Value.Hour = Now.Hour And DateTimePicker1.Value.Minute = Now.Minute And DateTimePicker1.Value.Second = Now.Second And DateTimePicker1.Checked = True Then
             ' Unchecking first keeps later ticks in the same second from starting another run.
             DateTimePicker1.Checked = False
             ' lee_regs reloads iNet on every tick, so the unchecked state must be saved here or
